@@ -3,7 +3,7 @@ Public Class CAudioboom
     Protected Friend CategoryID As String
     Protected Friend UUID As String
     Private mRecordedAt As DateTime
-    Private mTags As List(Of String)
+    Private mTags As New List(Of String)
     Protected Friend HasPublicLocation As Boolean
     Protected Friend AudioFile As String
     Protected Friend Latitude As String

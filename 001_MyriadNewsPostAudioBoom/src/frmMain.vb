@@ -9,7 +9,7 @@ Public Class frmMain
     ''' Holds the access token pair. Initialise reads it at start-up and AccessTokenComplete writes
     ''' it, so authorisation carries over between runs for the same Windows user.
     ''' </summary>
-    Private Const C_REGROOT As String = "HKEY_CURRENT_USER\Software\PrinoVik\Myriad News v4\Capture\Audioboo"
+    Friend Const C_REGROOT As String = "HKEY_CURRENT_USER\Software\PrinoVik\Myriad News v4\Capture\Audioboo"
 
     Private mstrProfile As String = ""
     Private mstrDatabase As String = ""
@@ -598,6 +598,13 @@ Public Class frmMain
 
         txtTag.Focus()
 
+    End Sub
+
+    Private Sub tmrGetCategories_Tick(sender As Object, e As EventArgs)
+        tmrGetCategories.Enabled = False
+        lblStatus.Text = "Loading categories please wait..."
+        lblStatus.Visible = True
+        mAudioBoom.GetCategories(AddressOf GetCategoriesComplete)
     End Sub
 
     Private Sub frmMain_Shown(sender As Object, e As EventArgs) Handles Me.Shown
