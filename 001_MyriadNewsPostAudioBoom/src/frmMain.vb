@@ -323,7 +323,7 @@ Public Class frmMain
 
         If Not strDataLocation.EndsWith(IO.Path.DirectorySeparatorChar) Then _
           strDataLocation &= IO.Path.DirectorySeparatorChar
-        strDataLocation &= "News\StoryFiles\"
+        strDataLocation &= "News\StoryFiles\".Replace("\"c, IO.Path.DirectorySeparatorChar)
 
         Try
 
