@@ -168,6 +168,14 @@ Friend Class ___PSDebug
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Overloads InitDebug() with the program's command line: a /DEBUG among the arguments sets
+    ''' debugging as bCommandLineDebug does.
+    ''' </summary>
+    Public Shared Sub InitDebug(ByRef CustomFilePart As String, ByVal CommandLineArgs As List(Of String))
+        InitDebug(CustomFilePart, CommandLineArgs.Exists(Function(Arg) Arg.ToUpper = "/DEBUG"))
+    End Sub
+
     '               Public Append() Function ...
     '               =====================================================
 

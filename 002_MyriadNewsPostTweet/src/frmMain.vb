@@ -14,7 +14,7 @@ Public Class frmMain
    ''' The same limit drives both the counter and the send check.
    ''' </summary>
    Private Const C_TWEET_LIMIT As Integer = 280              'Twitter's maximum tweet length
-   Private Const C_REG_ROOT As String = "SOFTWARE\PrinoVik\Myriad News v4\Edit"
+   Friend Const C_REG_ROOT As String = "SOFTWARE\PrinoVik\Myriad News v4\Edit"
 
    'Authentication
    Private mRequestToken As String = ""
@@ -152,6 +152,7 @@ Public Class frmMain
          ' btnTweet starts disabled in the designer and is only enabled after a successful
          ' sign-in.
          btnTweet.Enabled = True
+         If mbAutoSend Then btnTweet_Click(btnTweet, EventArgs.Empty)
       Else
          lblAuth.Text = "Authentication failure."
          btnTweet.Enabled = False
