@@ -8,6 +8,7 @@ for project in 001_MyriadNewsPostAudioBoom/tests/MyriadNewsPostAudioBoom.Tests.v
 done
 if [ -z "${DISPLAY:-}" ]; then
   Xvfb :98 -screen 0 1024x768x24 >/dev/null 2>&1 &
+  trap "kill $!" EXIT
   export DISPLAY=:98
   sleep 2
 fi

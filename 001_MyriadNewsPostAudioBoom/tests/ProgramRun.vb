@@ -15,6 +15,7 @@ Public Class ProgramRun
     Public SignInDialogs As Integer = 0
     Public ReadOnly Steps As New Queue(Of Func(Of Boolean))
     Private mTimedOut As Boolean
+    Private mLastAnswer As DateTime
 
     ''' <summary>
     ''' Every run uses this one UI thread, as a program has one: the windowing layer's quit message
@@ -64,10 +65,12 @@ Public Class ProgramRun
         For Each Open As Form In Application.OpenForms.Cast(Of Form).ToList
             If Not Open.Visible OrElse Open.DialogResult <> DialogResult.None Then Continue For
             If Open.GetType.Name = "MessageBoxForm" Then
+                mLastAnswer = Now
                 Messages.Add(CStr(Open.GetType.GetProperty("UIAMessage", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Open)))
                 Open.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = MessageAnswer.ToString).PerformClick()
             ElseIf Open.GetType.Name = "frmBrowser" Then
                 SignInDialogs += 1
+                mLastAnswer = Now
                 Dim Typed As String = PIN()
                 If Typed IsNot Nothing Then Open.Controls.Find("txtPIN", True)(0).Text = Typed
                 CType(Open.Controls.Find(If(Typed Is Nothing, "btnCancel", "btnOK"), True)(0), Button).PerformClick()
@@ -82,7 +85,8 @@ Public Class ProgramRun
             Application.ExitThread()
         End If
         If Steps.Count > 0 AndAlso Steps.Peek()() Then Steps.Dequeue()
-        If Steps.Count = 0 Then
+        ' Closing while a dialog's loop still unwinds would leave the program's own loop running.
+        If Steps.Count = 0 AndAlso Now > mLastAnswer.AddMilliseconds(500) Then
             For Each Open As Form In Application.OpenForms.Cast(Of Form).ToList
                 Open.Close()
             Next
