@@ -24,7 +24,7 @@ Public Class CAudioboomPublisher
     ''' Gets a request token, then raises RequestTokenComplete with the outcome.
     ''' </summary>
     Public Sub GetRequestToken()
-        RaiseEvent RequestTokenComplete(Attempt(Sub() mOAuth.GetRequestToken()))
+        RaiseEvent RequestTokenComplete(COAuth.Attempt(Sub() mOAuth.GetRequestToken(), LastError))
     End Sub
 
     ''' <summary>
@@ -40,7 +40,7 @@ Public Class CAudioboomPublisher
     ''' AccessTokenComplete with it.
     ''' </summary>
     Public Sub GetAccessToken(ByVal PIN As String)
-        Dim Status As Boolean = Attempt(Sub() mOAuth.GetAccessToken(PIN))
+        Dim Status As Boolean = COAuth.Attempt(Sub() mOAuth.GetAccessToken(PIN), LastError)
         If Status Then
             msAccessToken = mOAuth.Token
             msAccessTokenSecret = mOAuth.TokenSecret
@@ -57,12 +57,12 @@ Public Class CAudioboomPublisher
         Threading.ThreadPool.QueueUserWorkItem(
             Sub()
                 Dim Items As New List(Of cComboItem)
-                Dim Success As Boolean = Attempt(
+                Dim Success As Boolean = COAuth.Attempt(
                     Sub()
                         For Each Category As JToken In JObject.Parse(SendSigned("GET", "/categories", Nothing))("body")("categories")
                             Items.Add(New cComboItem(CStr(Category("title")), CStr(Category("id"))))
                         Next
-                    End Sub)
+                    End Sub, LastError)
                 Complete(Success, Items)
             End Sub)
     End Sub
@@ -72,7 +72,7 @@ Public Class CAudioboomPublisher
     ''' the image when there is one. Returns False with LastHTTPCode and LastError on failure.
     ''' </summary>
     Public Function PostBoom(ByVal Boom As CAudioboom) As Boolean
-        Return Attempt(
+        Return COAuth.Attempt(
             Sub()
                 Dim Boundary As String = "----" & Guid.NewGuid.ToString("N")
                 Dim Body As New MemoryStream
@@ -94,7 +94,7 @@ Public Class CAudioboomPublisher
                 Next
                 Write("--" & Boundary & "--" & vbCrLf)
                 SendSigned("POST", "/account/audio_clips", Nothing, Body.ToArray, "multipart/form-data; boundary=" & Boundary)
-            End Sub)
+            End Sub, LastError)
     End Function
 
     ''' <summary>
@@ -107,19 +107,6 @@ Public Class CAudioboomPublisher
             Return mOAuth.Send(Method, Path, Params, Nothing, Body, ContentType)
         Finally
             LastHTTPCode = mOAuth.LastHTTPCode
-        End Try
-    End Function
-
-    ''' <summary>
-    ''' Runs one call to the service: True when it succeeds, else False with LastError set.
-    ''' </summary>
-    Private Function Attempt(ByVal Work As Action) As Boolean
-        Try
-            Work()
-            Return True
-        Catch ex As Exception
-            LastError = ex.Message
-            Return False
         End Try
     End Function
 

@@ -167,6 +167,20 @@ Public Class COAuth
     End Sub
 
     ''' <summary>
+    ''' Runs one call to the service: True when it succeeds, else False with the error's message
+    ''' in LastError.
+    ''' </summary>
+    Public Shared Function Attempt(ByVal Work As Action, ByRef LastError As String) As Boolean
+        Try
+            Work()
+            Return True
+        Catch ex As Exception
+            LastError = ex.Message
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
     ''' The service's page where the user signs in and is shown the PIN for the request token.
     ''' </summary>
     Public Function AuthoriseURL() As String

@@ -15,10 +15,7 @@ Public Class AudioBoomPublisherTests
     End Function
 
     Private Shared Function Start(Run As ProgramRun, Args() As String, ParamArray Steps() As Func(Of Boolean)) As ProgramRun
-        For Each [Step] In Steps
-            Run.Steps.Enqueue([Step])
-        Next
-        Run.Run(Sub() MyriadNewsPostAudioBoom.My.MyApplication.Main(Args))
+        Run.Run(Sub() MyriadNewsPostAudioBoom.My.MyApplication.Main(Args), Steps)
         Return Run
     End Function
 

@@ -1,10 +1,10 @@
 Imports System.Threading
 
 ''' <summary>
-''' Starts a program through its own entry point on a UI thread of its own, then plays the
+''' Starts a program through its own entry point on the tests' UI thread, then plays the
 ''' user: one timer answers each message box (its text is kept in Messages) and sign-in dialog
-''' (the PIN from PIN, or Cancel when PIN gives Nothing); another tries the next of Steps until
-''' it returns True. When the steps run out, the open forms are closed; a step that never
+''' (the PIN from PIN, or Cancel when PIN gives Nothing); another tries the next step until it
+''' returns True. When the steps run out, the open forms are closed; a step that never
 ''' returns True waits for the program to end by itself.
 ''' </summary>
 Public Class ProgramRun
@@ -13,7 +13,7 @@ Public Class ProgramRun
     Public MessageAnswer As DialogResult = DialogResult.OK
     Public PIN As Func(Of String) = Function() Nothing
     Public SignInDialogs As Integer = 0
-    Public ReadOnly Steps As New Queue(Of Func(Of Boolean))
+    Private ReadOnly Steps As New Queue(Of Func(Of Boolean))
     Private mTimedOut As Boolean
     Private mLastAnswer As DateTime
 
@@ -35,13 +35,16 @@ Public Class ProgramRun
         Return Worker
     End Function
 
-    Public Sub Run(EntryPoint As Action, Optional TimeoutSeconds As Integer = 60)
+    Public Sub Run(EntryPoint As Action, ParamArray PlayedSteps() As Func(Of Boolean))
+        For Each [Step] In PlayedSteps
+            Steps.Enqueue([Step])
+        Next
         Dim Failure As Exception = Nothing
         Dim Done As New ManualResetEventSlim
         Work.Add(Sub()
                      ' A quit message left by the last run's ending would end this one at once.
                      Application.DoEvents()
-                     Dim Deadline As DateTime = Now.AddSeconds(TimeoutSeconds)
+                     Dim Deadline As DateTime = Now.AddSeconds(60)
                      ' Two timers, since a timer does not tick again while its handler waits in a dialog.
                      Dim Answerer As New Windows.Forms.Timer With {.Interval = 100, .Enabled = True}
                      Dim Player As New Windows.Forms.Timer With {.Interval = 100, .Enabled = True}

@@ -21,24 +21,18 @@ Public Class CTwitter
         mOAuth.Token = CStr(If(Registry.GetValue(C_SETTINGS, "AccessToken", Nothing), ""))
         mOAuth.TokenSecret = CStr(If(Registry.GetValue(C_SETTINGS, "AccessTokenSecret", Nothing), ""))
         If Not bForce AndAlso mOAuth.Token <> "" AndAlso mOAuth.TokenSecret <> "" Then Return True
-        Try
-            mOAuth.GetRequestToken()
-            Using Browser As New frmBrowser
-                Browser.NavigateTo(mOAuth.AuthoriseURL)
-                Browser.ShowDialog()
-                If Browser.Cancelled Then
-                    LastError = "The sign-in was cancelled."
-                    Return False
-                End If
-                mOAuth.GetAccessToken(Browser.txtPIN.Text)
-            End Using
-            Registry.SetValue(C_SETTINGS, "AccessToken", mOAuth.Token)
-            Registry.SetValue(C_SETTINGS, "AccessTokenSecret", mOAuth.TokenSecret)
-            Return True
-        Catch ex As Exception
-            LastError = ex.Message
-            Return False
-        End Try
+        Return COAuth.Attempt(
+            Sub()
+                mOAuth.GetRequestToken()
+                Using Browser As New frmBrowser
+                    Browser.NavigateTo(mOAuth.AuthoriseURL)
+                    Browser.ShowDialog()
+                    If Browser.Cancelled Then Throw New OperationCanceledException("The sign-in was cancelled.")
+                    mOAuth.GetAccessToken(Browser.txtPIN.Text)
+                End Using
+                Registry.SetValue(C_SETTINGS, "AccessToken", mOAuth.Token)
+                Registry.SetValue(C_SETTINGS, "AccessTokenSecret", mOAuth.TokenSecret)
+            End Sub, LastError)
     End Function
 
     ''' <summary>
@@ -46,13 +40,7 @@ Public Class CTwitter
     ''' LastError, when it is refused.
     ''' </summary>
     Public Function PostTweet(Text As String) As Boolean
-        Try
-            mOAuth.Send("POST", "/1.1/statuses/update.json", New Dictionary(Of String, String) From {{"status", Text}})
-            Return True
-        Catch ex As Exception
-            LastError = ex.Message
-            Return False
-        End Try
+        Return COAuth.Attempt(Sub() mOAuth.Send("POST", "/1.1/statuses/update.json", New Dictionary(Of String, String) From {{"status", Text}}), LastError)
     End Function
 
 End Class

@@ -13,10 +13,7 @@ Public Class TwitterPublisherTests
 
     Private Shared Function Start(Run As ProgramRun, Args() As String, ParamArray Steps() As Func(Of Boolean)) As ProgramRun
         Directory.CreateDirectory(Output)
-        For Each [Step] In Steps
-            Run.Steps.Enqueue([Step])
-        Next
-        Run.Run(Sub() MyriadNewsPostTweet.My.MyApplication.Main(Args))
+        Run.Run(Sub() MyriadNewsPostTweet.My.MyApplication.Main(Args), Steps)
         Return Run
     End Function
 
