@@ -76,7 +76,10 @@ Public Class CAudioboomPublisher
             Sub()
                 Dim Boundary As String = "----" & Guid.NewGuid.ToString("N")
                 Dim Body As New MemoryStream
-                Dim Write = Sub(Text As String) Body.Write(Encoding.UTF8.GetBytes(Text), 0, Encoding.UTF8.GetByteCount(Text))
+                Dim Write = Sub(Text As String)
+                                Dim Bytes() As Byte = Encoding.UTF8.GetBytes(Text)
+                                Body.Write(Bytes, 0, Bytes.Length)
+                            End Sub
                 Dim Fields As New Dictionary(Of String, String) From {
                     {"title", Boom.Title}, {"category_id", Boom.CategoryID}, {"recorded_at", Boom.RecordedAt},
                     {"tags", Boom.Tags}, {"public_location", Boom.HasPublicLocation.ToString.ToLower}}
