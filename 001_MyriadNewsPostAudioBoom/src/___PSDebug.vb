@@ -211,7 +211,12 @@ Friend Class ___PSDebug
             Case DebugIndent.None
             Case DebugIndent.Indent
             Case DebugIndent.Outdent
-                If Interlocked.Read(mIndentLevel) > 0 Then Interlocked.Decrement(mIndentLevel)
+                ' Decrements only the level that was read as above zero, so two threads can't both
+                ' take the last level.
+                Dim Level As Long = Interlocked.Read(mIndentLevel)
+                Do While Level > 0 AndAlso Interlocked.CompareExchange(mIndentLevel, Level - 1, Level) <> Level
+                    Level = Interlocked.Read(mIndentLevel)
+                Loop
             Case DebugIndent.ResetIndent
                 Interlocked.Exchange(mIndentLevel, 0)
         End Select
@@ -227,6 +232,7 @@ Friend Class ___PSDebug
             .Append(" ").Append(Space(CInt(mIndentLevel) * INDENT_SIZE)).Append(Message)
             .Append(vbNewLine)
         End With
+        P.Dispose()
 
         '   PREPARE THE LOG FILE NAME P-R-O-C-E-S-S    N-A-M-E   C-U-S-T-O-M   
         '                                              F-I-L-E   P-A-R-T  D-ATE

@@ -98,20 +98,24 @@ Public Class frmMain
         If CheckCommandLine() = False Then
             MsgBox("There was an error initialising this application: command line parameters are missing.", MsgBoxStyle.Exclamation)
             Application.Exit()
+            Exit Sub
         End If
 
         If My.Computer.Network.IsAvailable = False Then
             MsgBox("A network connection is not available, so this application cannot run.", MsgBoxStyle.Exclamation)
             Application.Exit()
+            Exit Sub
         End If
 
         If ReadStory() = False Then
             MsgBox("There was an error reading the Story information from the database.", MsgBoxStyle.Exclamation)
             Application.Exit()
+            Exit Sub
         End If
 
         If Initialise() = False Then
             Application.Exit()
+            Exit Sub
         End If
 
         tmrGetCategories.Enabled = True
@@ -171,8 +175,8 @@ Public Class frmMain
             ' Provider and DataTypeCompatibility parts are dropped and the rest kept, because
             ' SqlConnection rejects the Provider keyword. Example: "Provider=SQLOLEDB;Data
             ' Source=srv;Integrated Security=SSPI" gives "Data Source=srv;Integrated
-            ' Security=SSPI;". Parts are appended to the current value, so each set adds to it
-            ' rather than replacing it.
+            ' Security=SSPI;". Blank parts are dropped, so a missing value leaves it empty. Parts are
+            ' appended to the current value, so each set adds to it rather than replacing it.
             Dim strBits() As String
             Dim strBit As String
 
@@ -183,7 +187,7 @@ Public Class frmMain
                     Continue For
                 ElseIf strBit.ToLower.StartsWith("provider=") Then
                     Continue For
-                Else
+                ElseIf strBit.Trim.Length > 0 Then
                     mstrConnection = mstrConnection & strBit & ";"
                 End If
 
@@ -291,6 +295,8 @@ Public Class frmMain
                 ' GetThumbnailImage requires an abort callback. The thumbnail is scaled to the
                 ' 65x65 picture box.
                 imgThumb = bmpImage.GetThumbnailImage(picImage.Width, picImage.Height, New Image.GetThumbnailImageAbort(AddressOf ImageAbort), IntPtr.Zero)
+                ' The thumbnail is a copy, so the source bitmap and its hold on the file are released.
+                bmpImage.Dispose()
                 picImage.Image = imgThumb
             Else
                 lblUnsupported.Visible = True
@@ -374,6 +380,12 @@ Public Class frmMain
 
         PSDebug.Append("Start " & C_APP, DebugMode.Normal, DebugIndent.Indent)
 
+        If Status = False Then
+            MsgBox("Authorisation failed.", MsgBoxStyle.Exclamation)
+            PSDebug.Append("Finish " & C_APP, DebugMode.Normal, DebugIndent.Outdent)
+            Exit Sub
+        End If
+
         Registry.SetValue(C_REGROOT, "AccessToken", AccessToken)
         Registry.SetValue(C_REGROOT, "AccessTokenSecret", AccessTokenSecret)
 
@@ -424,6 +436,7 @@ Public Class frmMain
         If frmBrowser.Cancelled = False Then
             mAudioBoom.GetAccessToken(frmBrowser.txtPIN.Text)
         End If
+        frmBrowser.Dispose()
 
         PSDebug.Append("Finish " & C_APP, DebugMode.Normal, DebugIndent.Outdent)
 
@@ -583,9 +596,10 @@ Public Class frmMain
             ' An empty buffer at the end, as after a trailing comma, adds nothing.
             If str.Length = 0 Then Continue For
 
-            ' At the last character, the remaining text is added.
+            ' At the last character, the remaining text is added as one tag, since any comma in it
+            ' was inside quotes.
             If x = strItem.Length - 1 Then
-                strBits = Split(str, ",")
+                strBits = {str}
                 For y = 0 To strBits.GetUpperBound(0)
                     strList.Add(strBits(y))
                 Next

@@ -45,8 +45,12 @@ Public Class AudioBoomPublisherTests
 
     <Fact>
     Public Sub A_ProfileWithoutRegistryKeySaysParametersAreMissingAndExits()
+        SetTokens("", "")
+        Dim PIN As String = Audioboom.LastPIN
         Dim Run As ProgramRun = Start(StoryArgs(1001, "/PROFILE=Nobody"), UntilItEnds)
-        Assert.Equal("There was an error initialising this application: command line parameters are missing.", Run.Messages(0))
+        Assert.Equal("There was an error initialising this application: command line parameters are missing.", Run.Messages.Single)
+        ' Load stops there: no sign-in is started.
+        Assert.Equal(PIN, Audioboom.LastPIN)
     End Sub
 
     <Fact>
@@ -102,11 +106,15 @@ Public Class AudioBoomPublisherTests
     End Sub
 
     <Fact>
-    Public Sub D_CancelledSignInStoresNothing()
+    Public Sub D_CancelledOrRefusedSignInStoresNothing()
         SetTokens("", "")
         Dim Run As New ProgramRun With {.PIN = Function() Nothing}
         Assert.Equal(1, Start(Run, StoryArgs(1001), AtReady(Sub(f)
                                                                End Sub)).SignInDialogs)
+        Assert.Equal("", StoredToken)
+        Run = Start(New ProgramRun With {.PIN = Function() "0"}, StoryArgs(1001), AtReady(Sub(f)
+                                                                                          End Sub))
+        Assert.Equal("Authorisation failed.", Run.Messages.Single)
         Assert.Equal("", StoredToken)
     End Sub
 
