@@ -30,12 +30,18 @@ Public Class frmMain
    Private msTweetTail As String = ""
 
    Private mTwitter As CTwitter
+   Private mbKeepBodySelection As Boolean = False
 
 
    Private Sub rtfTweetText_Enter(sender As Object, e As EventArgs) Handles rtfTweetText.Enter
-      ' Queued rather than run here, so the selection is made after the focus change finishes and
+      ' The first entry, as the form opens, keeps the body selection made in Load. Later ones are
+      ' queued rather than run here, so the selection is made after the focus change finishes and
       ' is not undone by it.
-      BeginInvoke(New Action(Sub() rtfTweetText.SelectAll()))
+      If mbKeepBodySelection Then
+         mbKeepBodySelection = False
+      Else
+         BeginInvoke(New Action(Sub() rtfTweetText.SelectAll()))
+      End If
    End Sub
 
    Private Sub rtfTweetText_MouseDown(sender As Object, e As MouseEventArgs) Handles rtfTweetText.MouseDown
@@ -117,6 +123,7 @@ Public Class frmMain
       ' which is " Fire ".
       rtfTweetText.SelectionStart = msTweetHead.Length
       rtfTweetText.SelectionLength = rtfTweetText.Text.Length - msTweetHead.Length - msTweetTail.Length
+      mbKeepBodySelection = True
 
       ShowCharCount()
 

@@ -176,10 +176,11 @@ Public Class TwitterPublisherTests
     End Sub
 
     <Fact>
-    Public Sub H_EnteringTheTextSelectsAllOfIt()
-        Dim Selected As Integer = -1, Length As Integer
-        Start({"/HEAD=News:", "/TWEET=Fire"}, AtSignedIn(Sub(f)
-                                                            f.btnTweet.Focus()
+    Public Sub H_TheBodyIsSelectedAtOpenAndEnteringAgainSelectsAll()
+        Dim Selected As Integer = -1, Length As Integer, AtOpen As String = ""
+        Start({"/HEAD=News:", "/TWEET=Fire", "/TAIL=#x"}, AtSignedIn(Sub(f)
+                                                                        AtOpen = f.rtfTweetText.SelectedText
+                                                                        f.btnTweet.Focus()
                                                             f.rtfTweetText.Select(0, 0)
                                                             f.rtfTweetText.Focus()
                                                         End Sub),
@@ -187,6 +188,7 @@ Public Class TwitterPublisherTests
                              Selected = f.rtfTweetText.SelectionLength
                              Length = f.rtfTweetText.TextLength
                          End Sub))
+        Assert.Equal(" Fire ", AtOpen)
         Assert.Equal(Length, Selected)
     End Sub
 
