@@ -44,7 +44,7 @@ Public Class AudioBoomPublisherTests
     End Function
 
     <Fact>
-    Public Sub A_ProfileWithoutRegistryKeySaysParametersAreMissingAndExits()
+    Public Sub ProfileWithoutRegistryKeySaysParametersAreMissingAndExits()
         SetTokens("", "")
         Dim PIN As String = Audioboom.LastPIN
         Dim Run As ProgramRun = Start(StoryArgs(1001, "/PROFILE=Nobody"), UntilItEnds)
@@ -54,7 +54,7 @@ Public Class AudioBoomPublisherTests
     End Sub
 
     <Fact>
-    Public Sub B_C_E_StoryTitlePictureAndCategoriesAreShown()
+    Public Sub StoryTitlePictureAndCategoriesAreShown()
         Dim Title As String = "", Thumb, Box As Size, Unsupported As Boolean, Category As String = "", CategoryID As Object = Nothing
         Start(StoryArgs(1001), AtReady(Sub(f)
                                            Title = f.txtTitle.Text
@@ -72,20 +72,20 @@ Public Class AudioBoomPublisherTests
     End Sub
 
     <Fact>
-    Public Sub B_BlankTitleBecomesUntitled()
+    Public Sub BlankTitleBecomesUntitled()
         Dim Title As String = ""
         Start(StoryArgs(1004), AtReady(Sub(f) Title = f.txtTitle.Text))
         Assert.Equal("<Untitled>", Title)
     End Sub
 
     <Fact>
-    Public Sub B_UnknownDatabaseSaysSoAndExits()
+    Public Sub UnknownDatabaseSaysSoAndExits()
         Dim Run As ProgramRun = Start(StoryArgs(1001, "/DATABASE=Archive"), UntilItEnds)
         Assert.Equal("There was an error reading the Story information from the database.", Run.Messages(0))
     End Sub
 
     <Fact>
-    Public Sub C_StoryWithoutPictureSaysImageNotFound()
+    Public Sub StoryWithoutPictureSaysImageNotFound()
         Dim Text As String = "", Shown As Boolean
         Start(StoryArgs(1003), AtReady(Sub(f)
                                            Text = f.lblUnsupported.Text
@@ -96,7 +96,7 @@ Public Class AudioBoomPublisherTests
     End Sub
 
     <Fact>
-    Public Sub D_SignInWithThePinStoresTheTokensForTheNextStart()
+    Public Sub SignInWithThePinStoresTheTokensForTheNextStart()
         SetTokens("", "")
         Assert.Equal(1, Start(StoryArgs(1001), AtReady(Sub(f)
                                                           End Sub)).SignInDialogs)
@@ -106,7 +106,7 @@ Public Class AudioBoomPublisherTests
     End Sub
 
     <Fact>
-    Public Sub D_CancelledOrRefusedSignInStoresNothing()
+    Public Sub CancelledOrRefusedSignInStoresNothing()
         SetTokens("", "")
         Dim Run As New ProgramRun With {.PIN = Function() Nothing}
         Assert.Equal(1, Start(Run, StoryArgs(1001), AtReady(Sub(f)
@@ -119,7 +119,7 @@ Public Class AudioBoomPublisherTests
     End Sub
 
     <Fact>
-    Public Sub E_CategoryFailureShowsTheErrorAndCloses()
+    Public Sub CategoryFailureShowsTheErrorAndCloses()
         Dim Args() As String = StoryArgs(1001)
         SetTokens("token", "secret")
         Registry.SetValue(frmMain.C_REGROOT, "ServiceURL", "http://127.0.0.1:1")
@@ -132,7 +132,7 @@ Public Class AudioBoomPublisherTests
     End Sub
 
     <Fact>
-    Public Sub F_TagsSplitOnCommasOutsideQuotesAndRemoveSelectsTheNeighbour()
+    Public Sub TagsSplitOnCommasOutsideQuotesAndRemoveSelectsTheNeighbour()
         Dim Added, AfterRemove As String(), Selected As New List(Of Integer)
         Start(StoryArgs(1001), AtReady(
             Sub(f)
@@ -155,7 +155,7 @@ Public Class AudioBoomPublisherTests
     End Sub
 
     <Fact>
-    Public Sub G_PublishPostsTheBoomWithItsFieldsAudioAndImage()
+    Public Sub PublishPostsTheBoomWithItsFieldsAudioAndImage()
         SetTokens("", "")
         Dim Before As Integer = Audioboom.Clips.Count
         Dim Run As ProgramRun = Start(StoryArgs(1001), AtReady(Sub(f)
@@ -175,14 +175,14 @@ Public Class AudioBoomPublisherTests
     End Sub
 
     <Fact>
-    Public Sub G_PublishErrorShowsLastError()
+    Public Sub PublishErrorShowsLastError()
         Dim Run As ProgramRun = Start(StoryArgs(1001, "/AUDIO=" & Path.Combine(Data, "missing.wav")), AtReady(Sub(f) f.btnPublish.PerformClick()))
         Assert.StartsWith("An error occurred while posting to Audioboom:", Run.Messages.Single)
         Assert.Contains("missing.wav", Run.Messages.Single)
     End Sub
 
     <Fact>
-    Public Sub G_RefusedTokenOffersToReauthorise()
+    Public Sub RefusedTokenOffersToReauthorise()
         SetTokens("stale", "stale")
         Dim Run As New ProgramRun With {.PIN = Function() Audioboom.LastPIN, .MessageAnswer = DialogResult.Yes}
         Start(Run, StoryArgs(1001), AtReady(Sub(f) f.btnPublish.PerformClick()))
@@ -193,7 +193,7 @@ Public Class AudioBoomPublisherTests
     End Sub
 
     <Fact>
-    Public Sub H_DebugSwitchWritesTheIndentedLog()
+    Public Sub DebugSwitchWritesTheIndentedLog()
         Dim Folder As String = Path.Combine(Output, "DebugFiles")
         If Directory.Exists(Folder) Then Directory.Delete(Folder, True)
         Start(StoryArgs(1001, "/DEBUG"), AtReady(Sub(f)
@@ -205,7 +205,7 @@ Public Class AudioBoomPublisherTests
     End Sub
 
     <Fact>
-    Public Sub I_LoadingFormShowsUntilTheMainFormAndBrowserEmulationIsSetForTheRun()
+    Public Sub LoadingFormShowsUntilTheMainFormAndBrowserEmulationIsSetForTheRun()
         SetTokens("", "")
         Dim ValueName As String = Path.GetFileName(Process.GetCurrentProcess.MainModule.FileName)
         Dim Emulation As String = "HKEY_CURRENT_USER\Software\Microsoft\Internet Explorer\Main\FeatureControl\FEATURE_BROWSER_EMULATION"

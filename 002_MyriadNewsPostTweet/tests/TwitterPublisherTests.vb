@@ -39,7 +39,7 @@ Public Class TwitterPublisherTests
     End Function
 
     <Fact>
-    Public Sub A_DefaultTweetJoinsHeadBodyAndTailWithQuotesMended()
+    Public Sub DefaultTweetJoinsHeadBodyAndTailWithQuotesMended()
         Dim Joined, WithoutBody As String
         Start({"/HEAD=News:", "/TWEET=Fire at {0x22}the ""old"" mill{0x22}", "/TAIL=#local"}, AtSignedIn(Sub(f) Joined = f.rtfTweetText.Text))
         Start({"/HEAD=News:", "/TAIL=#local"}, AtSignedIn(Sub(f) WithoutBody = f.rtfTweetText.Text))
@@ -48,7 +48,7 @@ Public Class TwitterPublisherTests
     End Sub
 
     <Fact>
-    Public Sub B_CounterShowsRemainingNoneAndOverflowing()
+    Public Sub CounterShowsRemainingNoneAndOverflowing()
         Dim Counts As New List(Of String)
         Start({"/TWEET=x"}, AtSignedIn(Sub(f)
                                            For Each Length As Integer In {279, 280, 282}
@@ -60,7 +60,7 @@ Public Class TwitterPublisherTests
     End Sub
 
     <Fact>
-    Public Sub C_SignInWithThePinAuthenticatesAndTheTokenIsKept()
+    Public Sub SignInWithThePinAuthenticatesAndTheTokenIsKept()
         ForgetToken()
         Dim Status As String = "", Enabled As Boolean
         Dim Run As ProgramRun = Start({"/TWEET=x"}, AtSignedIn(Sub(f)
@@ -75,7 +75,7 @@ Public Class TwitterPublisherTests
     End Sub
 
     <Fact>
-    Public Sub C_CancelledSignInIsAFailure()
+    Public Sub CancelledSignInIsAFailure()
         ForgetToken()
         Dim Status As String = "", Enabled As Boolean = True
         Start(New ProgramRun, {"/TWEET=x"}, AtSignedIn(Sub(f)
@@ -87,7 +87,7 @@ Public Class TwitterPublisherTests
     End Sub
 
     <Fact>
-    Public Sub D_TweetPostsTheText()
+    Public Sub TweetPostsTheText()
         ForgetToken()
         Dim Text As String = Unique("Council budget approved")
         Dim Run As ProgramRun = Start({"/HEAD=News:", "/TWEET=" & Text}, AtSignedIn(Sub(f) f.btnTweet.PerformClick()))
@@ -96,7 +96,7 @@ Public Class TwitterPublisherTests
     End Sub
 
     <Fact>
-    Public Sub D_OverLongOrEmptyTextIsRefusedBeforeSending()
+    Public Sub OverLongOrEmptyTextIsRefusedBeforeSending()
         Dim Before As Integer = Twitter.Tweets.Count
         Dim Run As ProgramRun = Start({"/TWEET=x"}, AtSignedIn(Sub(f)
                                                                   f.btnTweet.Enabled = True
@@ -111,7 +111,7 @@ Public Class TwitterPublisherTests
     End Sub
 
     <Fact>
-    Public Sub D_RefusalShowsTheServiceError()
+    Public Sub RefusalShowsTheServiceError()
         ForgetToken()
         Dim Run As ProgramRun = Start({"/TWEET=" & Unique("Road closures")}, AtSignedIn(Sub(f)
                                                                                            f.btnTweet.PerformClick()
@@ -121,7 +121,7 @@ Public Class TwitterPublisherTests
     End Sub
 
     <Fact>
-    Public Sub E_ContextMenuEnablesAndRunsCutCopyPaste()
+    Public Sub ContextMenuEnablesAndRunsCutCopyPaste()
         Dim Enabled As New List(Of Boolean), Texts As New List(Of String)
         Dim RightClick = Sub(f As frmMain)
                              GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.rtfTweetText, {New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0)})
@@ -146,7 +146,7 @@ Public Class TwitterPublisherTests
     End Sub
 
     <Fact>
-    Public Sub F_AutoSendPostsOnceAuthorised()
+    Public Sub AutoSendPostsOnceAuthorised()
         ForgetToken()
         Dim Text As String = Unique("Flood warning")
         Dim Run As New ProgramRun With {.PIN = Function() Twitter.LastPIN}
@@ -156,7 +156,7 @@ Public Class TwitterPublisherTests
     End Sub
 
     <Fact>
-    Public Sub G_DebugSwitchWritesTheLog()
+    Public Sub DebugSwitchWritesTheLog()
         ' The program reads this switch from the process's own command line, so it runs as a process.
         Dim Folder As String = Path.Combine(Output, "DebugFiles")
         If Directory.Exists(Folder) Then Directory.Delete(Folder, True)
@@ -176,7 +176,7 @@ Public Class TwitterPublisherTests
     End Sub
 
     <Fact>
-    Public Sub H_TheBodyIsSelectedAtOpenAndEnteringAgainSelectsAll()
+    Public Sub TheBodyIsSelectedAtOpenAndEnteringAgainSelectsAll()
         Dim Selected As Integer = -1, Length As Integer, AtOpen As String = ""
         Start({"/HEAD=News:", "/TWEET=Fire", "/TAIL=#x"}, AtSignedIn(Sub(f)
                                                                         AtOpen = f.rtfTweetText.SelectedText
