@@ -563,10 +563,10 @@ Public Class frmMain
 
     Private Sub btnAddTag_Click(sender As System.Object, e As System.EventArgs) Handles btnAddTag.Click
 
-        Dim strBits(), strItem, str, strLetter As String
+        Dim strItem, str, strLetter As String
         Dim strList As List(Of String)
         Dim bInString As Boolean
-        Dim x, y As Integer
+        Dim x As Integer
 
         str = ""
         strList = New List(Of String)
@@ -599,10 +599,7 @@ Public Class frmMain
             ' At the last character, the remaining text is added as one tag, since any comma in it
             ' was inside quotes.
             If x = strItem.Length - 1 Then
-                strBits = {str}
-                For y = 0 To strBits.GetUpperBound(0)
-                    strList.Add(strBits(y))
-                Next
+                strList.Add(str)
             End If
         Next
 
